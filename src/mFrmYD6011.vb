@@ -340,7 +340,7 @@ Public Class mFrmYD6011
             'ヘッダー
             .CntHP.mcntHP_Init()
             .CntHP.mcntHP_NAME(0) = gHeaderTitle
-            .CntHP.mcntHP_NAME(1) = gstrName
+            .CntHP.mcntHP_NAME(1) = gstrIni名称
             .CntHP.mcntHP_NAME(2) = gstrVER
             .CntHP.mcntHP_NAME(3) = "店舗番号:"
             .CntHP.mcntHP_NAME(4) = Format(gintIni店舗, "####0")
@@ -459,6 +459,7 @@ Public Class mFrmYD6011
             .ShowDialog()
 
             'フォームが閉じたら、プログラムを終了する
+            Me.Enabled = True   ' Mono ignores Close on a disabled form, and the designer disables this one.
             Me.Close()
 
         End With
