@@ -14,7 +14,7 @@ Public Class ProgramDriver
     Public Shared ReadOnly AppDir As String = Application.StartupPath
     Public Shared ReadOnly SettingsFile As String = Path.Combine(AppDir, "INI", "Default.xml")
     Public Shared ReadOnly DefinitionFile As String = Path.Combine(AppDir, "INI", "YD6011_損益計算書.xml")
-    Private Shared ReadOnly mPristine As Byte() = File.ReadAllBytes(SettingsFile)
+    Private Shared ReadOnly mShipped As String = Path.Combine(AppDir, "Shipped", "Default.xml")
 
     Public SaveAs As String
     Public ReadOnly Messages As New List(Of String)
@@ -23,12 +23,15 @@ Public Class ProgramDriver
     Private ReadOnly mSteps As New Queue(Of Action(Of Frmプリント範囲))
     Private mBusy As Boolean
     Private mDeadline As Date
+    ' Mono does not fire a timer again while its tick runs, so a step that waits in a modal loop
+    ' leaves the answering to a second timer.
     Private WithEvents tmr As New Timer With {.Interval = 50}
+    Private WithEvents tmrAnswer As New Timer With {.Interval = 50}
 
     ''' <summary>Fresh globals and the shipped settings, as a new start of the program has them.</summary>
     Public Shared Sub ResetProgram(Optional ByVal keepFiles As Boolean = False)
         If Not keepFiles Then
-            File.WriteAllBytes(SettingsFile, mPristine)
+            File.Copy(mShipped, SettingsFile, True)
             File.Delete(DefinitionFile)
         End If
         mcnnMate = New OracleConnection
@@ -45,9 +48,17 @@ Public Class ProgramDriver
             mSteps.Enqueue(s)
         Next
         mDeadline = Now.AddSeconds(120)
+        Dim errors As New List(Of Exception)
+        Dim onError As Threading.ThreadExceptionEventHandler = Sub(sender, e) errors.Add(e.Exception)
+        AddHandler Application.ThreadException, onError
         tmr.Start()
+        tmrAnswer.Start()
         Application.Run(New mFrmYD6011)
         tmr.Stop()
+        tmrAnswer.Stop()
+        RemoveHandler Application.ThreadException, onError
+        If errors.Count > 0 Then Throw New Exception("the program failed", errors(0))
+        Assert.True(Now <= mDeadline, "the program did not end")
         Assert.True(mSteps.Count = 0, "the program ended before all steps ran")
     End Sub
 
@@ -60,7 +71,7 @@ Public Class ProgramDriver
         Return ctl.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
 
-    Private Sub tmr_Tick(sender As Object, e As EventArgs) Handles tmr.Tick
+    Private Sub tmrAnswer_Tick(sender As Object, e As EventArgs) Handles tmrAnswer.Tick
         For Each frm In Application.OpenForms.Cast(Of Form).ToList()
             If Not frm.Visible Then Continue For
             Select Case frm.GetType.Name
@@ -85,12 +96,14 @@ Public Class ProgramDriver
             End Select
         Next
         If Now > mDeadline Then
-            mSteps.Clear()
             For Each frm In Application.OpenForms.Cast(Of Form).ToList()
+                frm.Enabled = True
                 frm.Close()
             Next
-            Throw New TimeoutException("the program did not end")
         End If
+    End Sub
+
+    Private Sub tmr_Tick(sender As Object, e As EventArgs) Handles tmr.Tick
         If mBusy OrElse mSteps.Count = 0 OrElse Not gFrmプリント範囲.Visible Then Return
         If Application.OpenForms.Cast(Of Form).Any(Function(f) f.Visible AndAlso f IsNot gFrmプリント範囲 AndAlso TypeOf f IsNot mFrmYD6011) Then Return
         mBusy = True

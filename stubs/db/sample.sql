@@ -25,5 +25,5 @@ INSERT INTO sitzm SELECT ym + 5, s, d, 1, bumon, siire, 650000 * s + 5000 * m FR
 INSERT INTO idotz SELECT ym + 15, s, d, 1, bumon, siire, 10000 * (d - 102) FROM cell;
 INSERT INTO zaitz SELECT ym + 28, s, d, 1, bumon, siire, 4, 3000 * s FROM cell;
 INSERT INTO eigyz SELECT ym + 15, s, d, 400 * s + 10 * (d - 100), 1600 * s + 20 * (d - 100) FROM cell;
-INSERT INTO keihz SELECT ym + 20, s, d, k, 50000 * s * k FROM cell, generate_series(1, 4) k;
+INSERT INTO keihz SELECT ym + 20, s, d, k, 10000 * s * k FROM cell, generate_series(1, 4) k;
 INSERT INTO yosaz SELECT ym + 28, s, d, 1100000 * s, 700000 * s, 330000 * s FROM cell WHERE m >= 12;
