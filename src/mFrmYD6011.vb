@@ -273,6 +273,8 @@ Public Class mFrmYD6011
 
         'Xml_画面定義_Read()
         subXml_画面定義_Read()
+        ' A definition that can't be read closes the form, and FormClosed has released the shared objects.
+        If gobjCommDB Is Nothing Then Exit Sub
 
         'システムコモンｗｋ項目初期セット
         gobjSystm.subシステム_Clear_All()
@@ -303,6 +305,9 @@ Public Class mFrmYD6011
     Private Sub FrmYD6011_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
 
         Dim intI As Integer
+
+        ' Mono raises Shown even when Load has closed the form and FormClosed has released the dialog.
+        If gFrmプリント範囲 Is Nothing Then Exit Sub
 
         With gFrmプリント範囲
 
@@ -501,6 +506,7 @@ Public Class mFrmYD6011
                     End If
                 End With
                 sr.Close()
+                Me.Enabled = True   ' Mono ignores Close on a disabled form.
                 Me.Close()
             End Try
         Else

@@ -21,4 +21,24 @@ Public Class StartTests
         Assert.Equal("00001", ProgramDriver.Setting("Xml担当者"))
     End Sub
 
+    <Fact>
+    Public Sub BadDefinition_ShowsMessage90AndEnds()
+        ProgramDriver.ResetProgram()
+        File.WriteAllText(ProgramDriver.DefinitionFile, "<XmlData>", ProgramDriver.Shift_JIS)
+        Dim d As New ProgramDriver
+        d.Run()
+        Assert.Equal({"画面定義ファイルが読み込めません。"}, d.Messages)
+        Assert.True(gFrmプリント範囲 Is Nothing)
+    End Sub
+
+    <Fact>
+    Public Sub NoConnection_DBOpenFails()
+        Dim db As New clsCommDB With {.mstrPATH = ProgramDriver.AppDir}
+        Assert.True(db.pfc共通開始(Nothing))
+        db.Xml初期設定.Xmlオラクル = db.Xml初期設定.Xmlオラクル.Replace("5433", "5439")
+        Assert.False(db.pfcDBOpen())
+        db.mstrPATH = Path.GetTempPath()
+        Assert.False(db.pfc共通開始(Nothing))
+    End Sub
+
 End Class
