@@ -286,7 +286,7 @@ Namespace DataDynamics.ActiveReports
 
             Private ReadOnly txtPages As New System.Windows.Forms.TextBox With {
                 .Multiline = True, .ReadOnly = True, .ScrollBars = System.Windows.Forms.ScrollBars.Both,
-                .WordWrap = False, .Dock = System.Windows.Forms.DockStyle.Fill, .Font = New Font(FontFamily.GenericMonospace, 9)}
+                .WordWrap = False, .Dock = System.Windows.Forms.DockStyle.Fill, .Font = New Font("IPAGothic", 9)}
             Private mDocument As Document
 
             Public Sub New()
@@ -300,6 +300,7 @@ Namespace DataDynamics.ActiveReports
                 Set(ByVal value As Document)
                     mDocument = value
                     txtPages.Text = String.Join(vbCrLf & New String("="c, 60) & vbCrLf, value.Pages)
+                    txtPages.Select(0, 0)
                 End Set
             End Property
         End Class

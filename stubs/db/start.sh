@@ -16,6 +16,6 @@ if ! as_pg "$bin/pg_ctl -D $data status" >/dev/null 2>&1; then
   as_pg "$bin/pg_ctl -D $data -o \"-p $port -k /tmp -c listen_addresses=127.0.0.1\" -l $data/log -w start" >/dev/null
 fi
 psql() { command psql -h 127.0.0.1 -p $port -U postgres -v ON_ERROR_STOP=1 -q "$@"; }
-psql -d postgres -c "DROP DATABASE IF EXISTS yd6011" -c "DO \$\$BEGIN IF NOT EXISTS (SELECT FROM pg_roles WHERE rolname = 'mate') THEN CREATE ROLE mate LOGIN PASSWORD 'mate'; END IF; END\$\$" -c "CREATE DATABASE yd6011 OWNER mate"
+psql -d postgres -c "DROP DATABASE IF EXISTS yd6011 WITH (FORCE)" -c "DO \$\$BEGIN IF NOT EXISTS (SELECT FROM pg_roles WHERE rolname = 'mate') THEN CREATE ROLE mate LOGIN PASSWORD 'mate'; END IF; END\$\$" -c "CREATE DATABASE yd6011 OWNER mate"
 PGUSER=mate command psql -h 127.0.0.1 -p $port -d yd6011 -v ON_ERROR_STOP=1 -q -f "$top/db/yd6011.sql" -f "$here/sample.sql"
 echo "stand-in database ready on 127.0.0.1:$port"
