@@ -241,15 +241,6 @@ Namespace cls共通
             Return cmd
         End Function
 
-        Private Function fncGroupColumns(ByVal strTable As String, ByVal lstGroup As List(Of Integer)) As List(Of String)
-            Dim lst As New List(Of String)
-            For Each intSlot In lstGroup
-                Dim strCol As String = mSlotColumn(intSlot)
-                lst.Add(If(strTable <> "" AndAlso mColumns(strTable).Contains(" " & strCol & " "), strCol, "0") & " AS G" & strCol)
-            Next
-            Return lst
-        End Function
-
         Private Function fncParam(ByVal lstParam As List(Of Object), ByVal objValue As Object) As String
             lstParam.Add(objValue)
             Return ":p" & (lstParam.Count - 1)
@@ -258,13 +249,17 @@ Namespace cls共通
         ''' <summary>One item's read of its table, with every result column (0 where not its own).</summary>
         Private Function fncRead(ByVal intNo As Integer, ByVal udtItem As Item, ByVal lstGroup As List(Of Integer),
                                  ByVal lstCol As List(Of String), ByVal lstParam As List(Of Object)) As String
-            Dim str41 As Boolean = gPara取得(41).blnGetFlag AndAlso gPara取得(intNo).intTotal41 <> 0
-            Dim lstSel As List(Of String) = fncGroupColumns(udtItem.strTable, lstGroup)
+            Dim bln41 As Boolean = gPara取得(41).blnGetFlag AndAlso gPara取得(intNo).intTotal41 <> 0
+            Dim lstSel As New List(Of String)
+            For Each intSlot In lstGroup
+                Dim strCol As String = mSlotColumn(intSlot)
+                lstSel.Add(If(mColumns(udtItem.strTable).Contains(" " & strCol & " "), strCol, "0") & " AS G" & strCol)
+            Next
             For Each strCol In lstCol
                 Dim strExpr As String = "0"
-                If str41 AndAlso strCol = "TOT1_DKEI" Then
+                If bln41 AndAlso strCol = "TOT1_DKEI" Then
                     strExpr = gPara取得(intNo).intTotal41 & " * " & udtItem.strExpr(0)
-                ElseIf Not str41 AndAlso Array.IndexOf(udtItem.strCol, strCol) >= 0 Then
+                ElseIf Not bln41 AndAlso Array.IndexOf(udtItem.strCol, strCol) >= 0 Then
                     strExpr = udtItem.strExpr(Array.IndexOf(udtItem.strCol, strCol))
                 End If
                 lstSel.Add(strExpr & " AS " & strCol)
@@ -273,7 +268,7 @@ Namespace cls共通
             Dim lstWhere As New List(Of String)
             If udtItem.strKBN IsNot Nothing Then lstWhere.Add("KBN = " & udtItem.strKBN)
             If gPara基本(1).blnWhereFlag Then
-                If str41 Then
+                If bln41 Then
                     lstWhere.Add("YMD < " & fncParam(lstParam, gPara基本(1).lngFrom))
                 Else
                     lstWhere.Add("YMD BETWEEN " & fncParam(lstParam, gPara基本(1).lngFrom) & " AND " & fncParam(lstParam, gPara基本(1).lngTo))
