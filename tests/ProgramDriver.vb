@@ -87,7 +87,9 @@ Public Class ProgramDriver
                     Messages.Add(CStr(frm.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)))
                     frm.Close()
                 Case "mFrmRptPrint"
-                    Previews.Add(String.Join(vbLf, AllControls(frm).OfType(Of TextBox)().Select(Function(t) t.Text)))
+                    Dim text As String = String.Join(vbLf, AllControls(frm).OfType(Of TextBox)().Select(Function(t) t.Text))
+                    If text = "" Then Continue For
+                    Previews.Add(text)
                     frm.Close()
                 Case Else
                     For Each answer In Answers

@@ -5,7 +5,6 @@ Imports Npgsql
 Namespace System.Data.OracleClient
 
     Public NotInheritable Class OracleConnection
-        Implements IDisposable
 
         Friend ReadOnly mNpg As New NpgsqlConnection()
 
@@ -37,10 +36,6 @@ Namespace System.Data.OracleClient
 
         Public Sub Close()
             mNpg.Close()
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            mNpg.Dispose()
         End Sub
     End Class
 
