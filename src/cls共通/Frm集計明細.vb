@@ -183,7 +183,7 @@ Namespace cls共通
         Private Sub tmrWait_Tick(sender As Object, e As EventArgs) Handles tmrWait.Tick
             If mTask.IsCompleted Then
                 tmrWait.Stop()
-                Close()
+                DialogResult = DialogResult.OK
             End If
         End Sub
 
