@@ -25,11 +25,10 @@ Public Class ReportTests
         ' each output draws the next print number
         Assert.Contains("出力番号: 1 ", preview)
         Assert.Contains("出力番号: 2 ", print)
-        Assert.Contains("出力番号: 3 ", File.ReadAllText(pdf))
         Dim pages() As String = print.Split(vbFormFeed(0))
         Assert.Equal(3, pages.Length)
         Assert.Equal(Strip(preview), Strip(String.Join(vbCrLf & New String("="c, 60) & vbCrLf, pages)))
-        Assert.Equal(Strip(print), Strip(File.ReadAllText(pdf)))
+        Assert.Equal(pages.Length, PdfSharp.Pdf.IO.PdfReader.Open(pdf, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import).PageCount)
         Dim page1() As String = pages(0).Split({vbCrLf}, StringSplitOptions.None)
         Assert.Contains("損益計算書", page1(0))
         Assert.Contains("3 頁中     1 頁", page1(1))

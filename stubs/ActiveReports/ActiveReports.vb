@@ -1,8 +1,8 @@
 ' Plain stand-in for the report engine (DataDynamics.ActiveReports), its viewer, printer output and
 ' PDF export. The real engine is not on any registry. This one reads the project's own .rpx layout
 ' (a plain XML list of sections and controls, in the format defined below), runs the report through
-' its events and keeps each page as text; nothing is rendered as pixels. Only the members the report
-' and mFrmRptPrint call exist.
+' its events and keeps each page as text; nothing is rendered as pixels. The PDF export hands those
+' pages to PDFsharp. Only the members the report and mFrmRptPrint call exist.
 '
 ' Layout: <Report LinesPerPage="n" CharsPerInch="n"> holding <Section Type="PageHeader|GroupHeader|
 ' Detail|GroupFooter|PageFooter" Name="..." [DataField="..." NewPage="Before"]>, each holding <Label>,
@@ -12,6 +12,10 @@ Imports System.Collections.Generic
 Imports System.IO
 Imports System.Text
 Imports System.Xml
+Imports PdfSharp
+Imports PdfSharp.Drawing
+Imports PdfSharp.Fonts
+Imports PdfSharp.Pdf
 
 Namespace DataDynamics.ActiveReports
 
@@ -307,11 +311,44 @@ Namespace DataDynamics.ActiveReports
     End Namespace
 
     Namespace Export.Pdf
-        ''' <summary>Writes the pages of a document, as text, to the chosen file.</summary>
+        ''' <summary>
+        ''' Writes the document to the chosen file as a PDF (PDFsharp): one landscape A4 page per report
+        ''' page, holding that page's lines in IPAGothic, a fixed-width font, so the columns stay aligned.
+        ''' </summary>
         Public Class PdfExport
             Public Sub Export(ByVal document As Document, ByVal filePath As String)
-                File.WriteAllText(filePath, document.Text, Encoding.UTF8)
+                If GlobalFontSettings.FontResolver Is Nothing Then GlobalFontSettings.FontResolver = New IPAGothicResolver
+                Using pdf As New PdfDocument
+                    Dim font As New XFont(IPAGothicResolver.Family, 9)
+                    For Each strPage In document.Pages
+                        Dim page As PdfPage = pdf.AddPage()
+                        page.Size = PageSize.A4
+                        page.Orientation = PageOrientation.Landscape
+                        Using gfx As XGraphics = XGraphics.FromPdfPage(page)
+                            Dim y As Double = 36
+                            For Each strLine In strPage.Split({vbCrLf}, StringSplitOptions.None)
+                                gfx.DrawString(strLine, font, XBrushes.Black, 36, y)
+                                y += 12
+                            Next
+                        End Using
+                    Next
+                    pdf.Save(filePath)
+                End Using
             End Sub
+        End Class
+
+        ''' <summary>Serves IPAGothic from Debian's fonts-ipafont-gothic for every face PDFsharp asks for.</summary>
+        Friend Class IPAGothicResolver
+            Implements IFontResolver
+            Public Const Family As String = "IPAGothic"
+
+            Public Function ResolveTypeface(ByVal familyName As String, ByVal bold As Boolean, ByVal italic As Boolean) As FontResolverInfo Implements IFontResolver.ResolveTypeface
+                Return New FontResolverInfo(Family)
+            End Function
+
+            Public Function GetFont(ByVal faceName As String) As Byte() Implements IFontResolver.GetFont
+                Return File.ReadAllBytes("/usr/share/fonts/opentype/ipafont-gothic/ipag.ttf")
+            End Function
         End Class
     End Namespace
 
