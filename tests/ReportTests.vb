@@ -44,6 +44,28 @@ Public Class ReportTests
         Assert.Matches("^店舗 +全店合計 +部署 +店舗合計$", pages(2).Split({vbCrLf}, StringSplitOptions.None)(6))
     End Sub
 
+    <Fact>
+    Public Sub FixedStore_ListsItsCodeAndReportsOnlyIt()
+        ProgramDriver.ResetProgram()
+        File.WriteAllText(ProgramDriver.SettingsFile, File.ReadAllText(ProgramDriver.SettingsFile, ProgramDriver.Shift_JIS).Replace("<Xml処理店舗>99999<", "<Xml処理店舗>103<"), ProgramDriver.Shift_JIS)
+        Dim d As New ProgramDriver
+        Dim locked As Boolean
+        d.Run(Sub(dlg)
+                  locked = dlg.txt店舗From.ReadOnly AndAlso dlg.txt店舗To.ReadOnly
+                  dlg.txtカラーTo.Text = "1"
+              End Sub,
+              Sub(dlg) ProgramDriver.Press(dlg, Keys.F5),
+              Sub(dlg) ProgramDriver.Press(dlg, Keys.F1))
+        Assert.True(locked)
+        Dim pages() As String = Assert.Single(d.Previews).Split({New String("="c, 60)}, StringSplitOptions.None)
+        Assert.Equal(3, pages.Length)
+        For Each page In pages
+            Dim lines() As String = page.Trim(vbCr(0), vbLf(0)).Split({vbCrLf}, StringSplitOptions.None)
+            Assert.Equal("部署: 　　　     103", lines(4))
+        Next
+        Assert.Matches("(?m)^店舗 +1  本店 +部署 +103  雑貨\r?$", pages(0))
+    End Sub
+
     Private Shared Function Strip(ByVal text As String) As String
         Return System.Text.RegularExpressions.Regex.Replace(text.Replace(vbCrLf, vbLf), "出力番号: \d+|印字日時 : .*", "")
     End Function

@@ -141,6 +141,7 @@ Namespace cls共通
         Private ReadOnly mgbxChk(2), mgbxRbn(3) As GroupBox
         Private ReadOnly mchk(2, 8) As CheckBox
         Private ReadOnly mrbn(3, 8) As RadioButton
+        Private mlng処理店舗 As Long = 99999
 
         Public Sub New()
             Text = "プリント範囲"
@@ -217,15 +218,20 @@ Namespace cls共通
                                         End Sub
             AddHandler txt.KeyDown, Sub(sender As Object, e As KeyEventArgs)
                                         If e.KeyCode <> Keys.Enter Then Return
-                                        If txt.ReadOnly Then
+                                        If fnc自由選択(intItem) Then
                                             e.Handled = True
                                             sub自由選択(intItem)
                                         Else
                                             RaiseEvent Frmプリント範囲_TxtIn(intNo)
                                         End If
                                     End Sub
-            AddHandler txt.DoubleClick, Sub() If txt.ReadOnly Then sub自由選択(intItem)
+            AddHandler txt.DoubleClick, Sub() If fnc自由選択(intItem) Then sub自由選択(intItem)
         End Sub
+
+        ''' <summary>Whether an item's boxes open its free-selection list: not item 1 while the store is fixed.</summary>
+        Private Function fnc自由選択(ByVal intItem As Integer) As Boolean
+            Return mtxtFrom(intItem).ReadOnly AndAlso Not (intItem = 1 AndAlso mlng処理店舗 <> 99999)
+        End Function
 
         ''' <summary>Lays the items, check groups and radio groups out from the definitions.</summary>
         Private Sub Frmプリント範囲_Load(sender As Object, e As EventArgs) Handles Me.Load
@@ -269,6 +275,13 @@ Namespace cls共通
                     mtxtTo(intI).Text = CStr(udt.mlngInitTo)
                 End If
             Next
+            ' A processing store fixed by the settings (not 99999) is item 1's only value, as the fetch uses it.
+            mlng処理店舗 = CLng(gobjCommDB.Xml初期設定.Xml処理店舗)
+            If mlng処理店舗 <> 99999 Then
+                mtxtFrom(1).Text = CStr(mlng処理店舗)
+                mtxtFrom(1).ReadOnly = True
+                mtxtTo(1).ReadOnly = True
+            End If
             For intG As Integer = 1 To 2
                 subBoxLayout(mgbxChk(intG), gudtチェックボックス項目Data(intG), Function(b) mchk(intG, b))
             Next
