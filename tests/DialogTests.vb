@@ -56,6 +56,35 @@ Public Class DialogTests
         Assert.Equal("00042", ProgramDriver.Setting("Xml担当者"))
     End Sub
 
+    Private Shared Function Panel(ByVal dlg As Frmプリント範囲) As String()
+        Return ProgramDriver.AllControls(dlg.CntFP).OfType(Of Button).Select(Function(b) b.Text.Replace(vbCrLf, "|")).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub Shift_ShowsKeys13To24_AClickOnOneRunsIt()
+        ProgramDriver.ResetProgram()
+        Dim d As New ProgramDriver
+        Dim shifted(), released() As String, opened As Boolean
+        d.Answers.Add(Function(f)
+                          If TypeOf f IsNot FrmYD6011_設定 Then Return False
+                          opened = True
+                          ProgramDriver.AllControls(f).OfType(Of Button).First(Function(b) b.Text = "キャンセル").PerformClick()
+                          Return True
+                      End Function)
+        d.Run(Sub(dlg)
+                  ProgramDriver.Press(dlg, Keys.ShiftKey Or Keys.Shift)
+                  shifted = Panel(dlg)
+                  GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dlg, {New KeyEventArgs(Keys.ShiftKey)})
+                  released = Panel(dlg)
+                  ProgramDriver.Press(dlg, Keys.ShiftKey Or Keys.Shift)
+                  ProgramDriver.AllControls(dlg.CntFP).OfType(Of Button).First(Function(b) b.Text.StartsWith("F5 ")).PerformClick()
+              End Sub,
+              Sub(dlg) ProgramDriver.Press(dlg, Keys.F1))
+        Assert.Equal({"F1 |担当者", "", "", "", "F5 |設定", "", "", "", "", "", "", ""}, shifted)
+        Assert.Equal({"F1|終了", "", "F3|中止", "", "F5|表示", "F6|即印字", "F7|ＰＤＦ", "F8|ＣＳＶ", "", "", "", ""}, released)
+        Assert.True(opened)
+    End Sub
+
     <Fact>
     Public Sub Definition_Flag1ShowsAnItem_Flag10ChoosesFromAList()
         ProgramDriver.ResetProgram()

@@ -2,7 +2,8 @@ Namespace cls共通
 
     ''' <summary>
     ''' The function-key panel: keys F1 to F12 (1 to 12; 13 to 24 are Shift+F1 to Shift+F12), a message
-    ''' line and a progress bar. A click on a key raises FP_Click with its number.
+    ''' line and a progress bar. The twelve buttons show keys 1 to 12, or 13 to 24 while Shift is held
+    ''' (cntsubFP_Shift); a click on one raises FP_Click with the number of the key it shows.
     ''' </summary>
     Public Class CntFP
         Inherits UserControl
@@ -20,6 +21,7 @@ Namespace cls共通
         Private ReadOnly mbtn(12) As Button
         Private ReadOnly lblMsg As New Label With {.Left = 10, .Top = 4, .Width = 700, .Height = 20}
         Private ReadOnly pbar As New ProgressBar With {.Left = 720, .Top = 4, .Width = 270, .Height = 16}
+        Private mintShift As Integer
 
         Public Sub New()
             Height = 76
@@ -29,7 +31,7 @@ Namespace cls共通
             For intI As Integer = 1 To 12
                 Dim intKey As Integer = intI
                 mbtn(intI) = New Button With {.Left = 10 + (intI - 1) * 82, .Top = 28, .Width = 78, .Height = 42}
-                AddHandler mbtn(intI).Click, Sub() RaiseEvent FP_Click(intKey)
+                AddHandler mbtn(intI).Click, Sub() RaiseEvent FP_Click(intKey + mintShift)
                 Controls.Add(mbtn(intI))
             Next
         End Sub
@@ -45,10 +47,11 @@ Namespace cls共通
             Select Case intMode
                 Case 1
                     For intI As Integer = 1 To 12
-                        mbtn(intI).Text = If(mcntFPintF_FUNC(intI), mcntFPstrL_NAME(intI) & vbCrLf & mcntFPstrB_NAME(intI), "")
-                        mbtn(intI).Enabled = mcntFPintF_FUNC(intI)
-                        mbtn(intI).BackColor = If(mcntFPintF_FUNC(intI) AndAlso Not mcntFPcolBColor(intI).IsEmpty, mcntFPcolBColor(intI), SystemColors.Control)
-                        mbtn(intI).ForeColor = If(mcntFPcolFColor(intI).IsEmpty, Color.Black, mcntFPcolFColor(intI))
+                        Dim intKey As Integer = intI + mintShift
+                        mbtn(intI).Text = If(mcntFPintF_FUNC(intKey), mcntFPstrL_NAME(intKey) & vbCrLf & mcntFPstrB_NAME(intKey), "")
+                        mbtn(intI).Enabled = mcntFPintF_FUNC(intKey)
+                        mbtn(intI).BackColor = If(mcntFPintF_FUNC(intKey) AndAlso Not mcntFPcolBColor(intKey).IsEmpty, mcntFPcolBColor(intKey), SystemColors.Control)
+                        mbtn(intI).ForeColor = If(mcntFPcolFColor(intKey).IsEmpty, Color.Black, mcntFPcolFColor(intKey))
                     Next
                 Case 5
                     lblMsg.Text = mcntFPstrMsg
@@ -56,6 +59,13 @@ Namespace cls共通
                     pbar.Maximum = Math.Max(mcntFPintPbar(0), 0)
                     pbar.Value = Math.Max(0, Math.Min(mcntFPintPbar(1), pbar.Maximum))
             End Select
+        End Sub
+
+        ''' <summary>Shows keys 13 to 24 while Shift is held, keys 1 to 12 otherwise.</summary>
+        Public Sub cntsubFP_Shift(ByVal blnShift As Boolean)
+            If mintShift = If(blnShift, 12, 0) Then Return
+            mintShift = If(blnShift, 12, 0)
+            cntsubFP_Disp(1)
         End Sub
 
     End Class

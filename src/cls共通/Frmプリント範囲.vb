@@ -384,9 +384,14 @@ Namespace cls共通
         End Sub
 
         Private Sub Frmプリント範囲_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+            If e.KeyCode = Keys.ShiftKey Then CntFP.cntsubFP_Shift(True)
             If e.KeyCode < Keys.F1 OrElse e.KeyCode > Keys.F12 Then Return
             e.Handled = True
             subKey(e.KeyCode - Keys.F1 + 1 + If(e.Shift, 12, 0))
+        End Sub
+
+        Private Sub Frmプリント範囲_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
+            If e.KeyCode = Keys.ShiftKey Then CntFP.cntsubFP_Shift(False)
         End Sub
 
         Private Sub CntFP_FP_Click(ByVal intKey As Integer) Handles CntFP.FP_Click
@@ -398,6 +403,8 @@ Namespace cls共通
             If Not Fkey(intKey) Then Return
             If intKey = 13 Then sub担当者()
             RaiseEvent Frmプリント範囲_Out(intKey)
+            ' Shift may have been released while another form had the keys.
+            CntFP.cntsubFP_Shift((ModifierKeys And Keys.Shift) = Keys.Shift)
         End Sub
 
         Private Sub sub担当者()
