@@ -1322,11 +1322,13 @@ Public Class mFrmYD6011
             End If
 
             ' Monthly periods 1 to 12 are also added into period 13, so row 13 is the year-to-date
-            ' total. Every field of row 13 is built only this way, opening stock included, so it
-            ' is the sum of the twelve monthly values. Periods 14 and 15 are never added into 13.
+            ' total. Every field of row 13 is built only this way and is the sum of the twelve
+            ' monthly values, except opening stock, which is period 1's: the year's opening.
+            ' Periods 14 and 15 are never added into 13.
             Select Case gItemData.lngITEM
                 Case 1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12
 
+                    If intType = 1 And intKikan <> 1 Then Exit Select
                     gItemData.lngITEM = 13
                     strKEY(2) = gItemData.lngITEM
 
@@ -1362,6 +1364,7 @@ Public Class mFrmYD6011
             Select Case gItemData.lngITEM
                 Case 1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12
 
+                    If intType = 1 And intKikan <> 1 Then Exit Select
                     gItemData.lngITEM = 13
                     strKEY(2) = gItemData.lngITEM
 
@@ -1398,6 +1401,7 @@ Public Class mFrmYD6011
             Select Case gItemData.lngITEM
                 Case 1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12
 
+                    If intType = 1 And intKikan <> 1 Then Exit Select
                     gItemData.lngITEM = 13
                     strKEY(2) = gItemData.lngITEM
 
@@ -1513,10 +1517,9 @@ Public Class mFrmYD6011
         rowFind("SIIRE") = CDec(rowFind("SIIRE")) + CDec(dROW("YOS_TEN_DKEI"))
         rowFind("URKEI") = CDec(rowFind("URKEI")) + CDec(dROW("YOS_TEN_URKEI"))
         rowFind("SORI") = CDec(rowFind("SORI")) + CDec(dROW("YOS_TEN_SORI"))
-        ' Budget cost of sales is the row's sales minus its gross profit, read after the two lines
-        ' above have added this row's amounts. For example, a row at URKEI 1000 and SORI 300 gets
-        ' 700 added.
-        rowFind("UDKEI") = CDec(rowFind("UDKEI")) + (CDec(rowFind("URKEI")) - CDec(rowFind("SORI")))
+        ' Budget cost of sales is the fetched row's sales minus its gross profit. For example, a
+        ' row at YOS_TEN_URKEI 1000 and YOS_TEN_SORI 300 gets 700 added.
+        rowFind("UDKEI") = CDec(rowFind("UDKEI")) + (CDec(dROW("YOS_TEN_URKEI")) - CDec(dROW("YOS_TEN_SORI")))
     End Sub
 #End Region
 

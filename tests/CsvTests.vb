@@ -30,6 +30,11 @@ Public Class CsvTests
         For i As Integer = 5 To 15
             Assert.Equal(closing(i), opening(i + 1))
         Next
+        ' the year opens with the first month's stock and closes with the last month's
+        Assert.Equal(opening(5), opening(17))
+        Assert.Equal(closing(16), closing(17))
+        ' a store's budget cost of sales: 3 departments x (budget sales 13,200,000 - gross profit 3,960,000)
+        Assert.Equal("27720000", Line(lines, "1,本店,99999,店舗合計,売上原価")(20))
         Assert.Equal((1121000 + 1122000 + 1123000 + 2121000 + 2122000 + 2123000).ToString, Line(lines, "99999,全店合計,99999,店舗合計,売上高(売価)")(5))
         Assert.Equal(Path.GetDirectoryName(csv), ProgramDriver.Setting("XmlCSV_WRITE_PATHLast"))
     End Sub
