@@ -1703,6 +1703,7 @@ Public Class mFrmYD6011
                 Case 17 '//設定
                     Dim frm As New FrmYD6011_設定
                     frm.ShowDialog()
+                    frm.Dispose()
                     frm = Nothing
                     .CntFP.cntsubFP_Disp(1)
 
@@ -1724,6 +1725,7 @@ Public Class mFrmYD6011
                             ' for print and 3 for PDF.
                             gintPrintType = 1
                             gFrmPrint.ShowDialog()
+                            gFrmPrint.Dispose()
                             gFrmPrint = Nothing
                         End If
                     End If
@@ -1739,6 +1741,7 @@ Public Class mFrmYD6011
                             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
                             gFrmプリント範囲.CntFP.Refresh()
                             gFrmPrint.ShowDialog()
+                            gFrmPrint.Dispose()
                             gFrmPrint = Nothing
                             If gobjCommDB.FncGET_MSG(25, 25) Then
                                 gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
@@ -1761,6 +1764,7 @@ Public Class mFrmYD6011
                             If intRC = 0 Then
                                 gintPrintType = 3
                                 gFrmPrint.ShowDialog()
+                                gFrmPrint.Dispose()
                                 gFrmPrint = Nothing
                             End If
                         Else
