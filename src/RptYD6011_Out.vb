@@ -12,7 +12,7 @@ Public Class RptYD6011_Out
     ''' Counts formatted detail sections for the alternating shading; it is separate from the data
     ''' cursor mintI.
     ''' </summary>
-    Private i As Integer
+    Private mintDetail_Cnt As Integer
 
     ''' <summary>
     ''' Runs once before the first FetchData. It registers every unbound field that FetchData and
@@ -63,7 +63,7 @@ Public Class RptYD6011_Out
         Fields.Add("MONTH15")
 
         ' Restarts the shading counter so the first detail row of every run is white.
-        i = 0
+        mintDetail_Cnt = 0
 
         ' FetchData never writes these five fields, so they keep the values set here for every
         ' row.
@@ -86,7 +86,7 @@ Public Class RptYD6011_Out
 
         Dim j As Integer = 0        'カウンタ
 
-        If mintI > mintDitailMax - 1 Then
+        If mintI > mintDetailMax - 1 Then
             eArgs.EOF = True    'レコードの終わりは、True
             Exit Sub
         End If
@@ -294,14 +294,14 @@ Public Class RptYD6011_Out
                 "(" & gudt帳票ヘッダー項目Data(rowIndex).mstrHeaderNm3 & "：" & lblBUSYOCD.Text & ")" & lblBUSYONM.Text & _
                 "(" & gudt帳票ヘッダー項目Data(rowIndex).mstrHeaderNm5 & "：" & lblName.Text & ")")
 
-        ' i counts formatted detail sections, so even counts, including the first row, are white
-        ' and odd ones are WhiteSmoke.
-        If i Mod 2 = 0 Then
+        ' mintDetail_Cnt counts formatted detail sections, so even counts, including the first row,
+        ' are white and odd ones are WhiteSmoke.
+        If mintDetail_Cnt Mod 2 = 0 Then
             Detail.BackColor = Color.White
         Else
             Detail.BackColor = Color.WhiteSmoke
         End If
-        i += 1
+        mintDetail_Cnt += 1
     End Sub
 
     '*** レイアウトコード ***
@@ -313,7 +313,7 @@ Public Class RptYD6011_Out
     ''' hold every row before New is called. Rows added afterwards are never fetched, and with zero
     ''' rows the first FetchData ends the report at once.
     ''' </summary>
-    Private mintDitailMax As Integer = gdtbPrint.Rows.Count
+    Private mintDetailMax As Integer = gdtbPrint.Rows.Count
 
     Private Row As DataRow
     Private intTENPO As Integer
@@ -559,32 +559,32 @@ Public Class RptYD6011_Out
         ' print-range form, orders them by POSY and writes up to ten of them to lbl1 to lbl10. It
         ' then writes the chosen radio options to lbl11 to lbl13 and sets the column captions.
         Dim dtbsort As DataTable
-        Dim dtbtilet As New DataTable
+        Dim dtbTitle As New DataTable
         Dim strsort As String
         Dim intj As Integer
 
         strsort = " POSY "
-        subdtbTilet_New_Set(dtbtilet)
+        subdtbTitle_New_Set(dtbTitle)
         ' Starts at -1 so that after n rows are stored intj holds n-1, the last row index, which
         ' Sub検索条件設定 takes as an inclusive bound. With no conditions it stays -1 and nothing is
         ' written.
         intj = -1
-        Sub検索条件格納(dtbtilet, intj)
+        Sub検索条件格納(dtbTitle, intj)
 
         'データテーブルのソート
-        Dim dv As DataView = dtbtilet.DefaultView
+        Dim dv As DataView = dtbTitle.DefaultView
         ' Clone copies the schema only. The sorted rows are copied into it because Sub検索条件設定 reads
         ' Rows by index, and index order ignores the DataView sort.
-        dtbsort = dtbtilet.Clone
+        dtbsort = dtbTitle.Clone
         dv.Sort = strsort
         For Each drv As DataRowView In dv
             dtbsort.ImportRow(drv.Row)
         Next
-        dtbtilet.Clear()
+        dtbTitle.Clear()
         ' Sorting keeps the row count, so intj is still the last valid index.
-        dtbtilet = dtbsort
-        Sub検索条件設定(dtbtilet, intj)
-        dtbtilet = Nothing
+        dtbTitle = dtbsort
+        Sub検索条件設定(dtbTitle, intj)
+        dtbTitle = Nothing
         Dim iRow As Integer
 
         iRow = 2
@@ -702,7 +702,7 @@ Public Class RptYD6011_Out
     ''' <summary>
     ''' 概要  :データテーブル列を設定
     ''' </summary>
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As DataTable)
 
         ' With these defaults, a row that never sets TO or TOFLAG reads "" and 0. The CStr and
         ' CInt calls in Sub検索条件設定 then never meet DBNull, and such a row shows no upper bound.
