@@ -83,9 +83,6 @@ Public Class RptYD6011_Out
     ''' </summary>
     Private Sub RptYD6011_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
 
-
-        Dim j As Integer = 0        'カウンタ
-
         If mintI > mintDetailMax - 1 Then
             eArgs.EOF = True    'レコードの終わりは、True
             Exit Sub
@@ -194,67 +191,67 @@ Public Class RptYD6011_Out
             Case Else
                 ' Percentages arrive already multiplied by 100, so 12.34 prints as "12.3%". Zero
                 ' prints as an empty cell, whereas the two numeric branches print zero as "0".
-                If CDec(Row("MONTH01")) = CDec(0) Then
+                If CDec(Row("MONTH01")) = 0 Then
                     Fields("MONTH01").Value = ""
                 Else
                     Fields("MONTH01").Value = Format(CDec(Row("MONTH01")), "#,##0.0") & "%"
                 End If
-                If CDec(Row("MONTH02")) = CDec(0) Then
+                If CDec(Row("MONTH02")) = 0 Then
                     Fields("MONTH02").Value = ""
                 Else
                     Fields("MONTH02").Value = Format(CDec(Row("MONTH02")), "#,##0.0") & "%"
                 End If
-                If CDec(Row("MONTH03")) = CDec(0) Then
+                If CDec(Row("MONTH03")) = 0 Then
                     Fields("MONTH03").Value = ""
                 Else
                     Fields("MONTH03").Value = Format(CDec(Row("MONTH03")), "#,##0.0") & "%"
                 End If
-                If CDec(Row("MONTH04")) = CDec(0) Then
+                If CDec(Row("MONTH04")) = 0 Then
                     Fields("MONTH04").Value = ""
                 Else
                     Fields("MONTH04").Value = Format(CDec(Row("MONTH04")), "#,##0.0") & "%"
                 End If
-                If CDec(Row("MONTH05")) = CDec(0) Then
+                If CDec(Row("MONTH05")) = 0 Then
                     Fields("MONTH05").Value = ""
                 Else
                     Fields("MONTH05").Value = Format(CDec(Row("MONTH05")), "#,##0.0") & "%"
                 End If
-                If CDec(Row("MONTH06")) = CDec(0) Then
+                If CDec(Row("MONTH06")) = 0 Then
                     Fields("MONTH06").Value = ""
                 Else
                     Fields("MONTH06").Value = Format(CDec(Row("MONTH06")), "#,##0.0") & "%"
                 End If
-                If CDec(Row("MONTH07")) = CDec(0) Then
+                If CDec(Row("MONTH07")) = 0 Then
                     Fields("MONTH07").Value = ""
                 Else
                     Fields("MONTH07").Value = Format(CDec(Row("MONTH07")), "#,##0.0") & "%"
                 End If
-                If CDec(Row("MONTH08")) = CDec(0) Then
+                If CDec(Row("MONTH08")) = 0 Then
                     Fields("MONTH08").Value = ""
                 Else
                     Fields("MONTH08").Value = Format(CDec(Row("MONTH08")), "#,##0.0") & "%"
                 End If
-                If CDec(Row("MONTH09")) = CDec(0) Then
+                If CDec(Row("MONTH09")) = 0 Then
                     Fields("MONTH09").Value = ""
                 Else
                     Fields("MONTH09").Value = Format(CDec(Row("MONTH09")), "#,##0.0") & "%"
                 End If
-                If CDec(Row("MONTH10")) = CDec(0) Then
+                If CDec(Row("MONTH10")) = 0 Then
                     Fields("MONTH10").Value = ""
                 Else
                     Fields("MONTH10").Value = Format(CDec(Row("MONTH10")), "#,##0.0") & "%"
                 End If
-                If CDec(Row("MONTH11")) = CDec(0) Then
+                If CDec(Row("MONTH11")) = 0 Then
                     Fields("MONTH11").Value = ""
                 Else
                     Fields("MONTH11").Value = Format(CDec(Row("MONTH11")), "#,##0.0") & "%"
                 End If
-                If CDec(Row("MONTH12")) = CDec(0) Then
+                If CDec(Row("MONTH12")) = 0 Then
                     Fields("MONTH12").Value = ""
                 Else
                     Fields("MONTH12").Value = Format(CDec(Row("MONTH12")), "#,##0.0") & "%"
                 End If
-                If CDec(Row("MONTH13")) = CDec(0) Then
+                If CDec(Row("MONTH13")) = 0 Then
                     Fields("MONTH13").Value = ""
                 Else
                     Fields("MONTH13").Value = Format(CDec(Row("MONTH13")), "#,##0.0") & "%"
@@ -265,12 +262,12 @@ Public Class RptYD6011_Out
         ' Columns 14 and 15 take ZTAIHI and YTAIHI and are percentages for every item, whatever
         ' unit the month columns use; the row's own MONTH14 and MONTH15 values are not read. Zero
         ' prints blank here too.
-        If CDec(Row("ZTAIHI")) = CDec(0) Then
+        If CDec(Row("ZTAIHI")) = 0 Then
             Fields("MONTH14").Value = ""
         Else
             Fields("MONTH14").Value = Format(CDec(Row("ZTAIHI")), "#,##0.0") & "%"
         End If
-        If CDec(Row("YTAIHI")) = CDec(0) Then
+        If CDec(Row("YTAIHI")) = 0 Then
             Fields("MONTH15").Value = ""
         Else
             Fields("MONTH15").Value = Format(CDec(Row("YTAIHI")), "#,##0.0") & "%"
