@@ -1034,8 +1034,7 @@ Public Class mFrmYD6011
     ''' </summary>
     Private Sub subＣＳＶ書出処理()
 
-        Dim mstrファイル As String
-        Dim mintData As Integer
+        Dim intData As Integer
 
         If gobjCommDB.FncGET_MSG(26, 26) Then
             gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
@@ -1055,12 +1054,11 @@ Public Class mFrmYD6011
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".CSV"
 
         gobjCommDB.pfcCSV_Write_Main()
-        mstrファイル = gobjCommDB.mstrCSV_Write_File_Name
-        mintData = gobjCommDB.mintCSV_Write_Status
+        intData = gobjCommDB.mintCSV_Write_Status
 
         ' Status 0 means a file was chosen, 1 shows the title message and 2 means cancelled.
         ' Anything else is an error, and nothing is written unless the status is 0.
-        Select Case mintData
+        Select Case intData
 
             Case 0 'OK
 
@@ -1174,20 +1172,19 @@ Public Class mFrmYD6011
         Dim intTenpo As Integer
         Dim intBusyo As Integer
         Dim adtData As DataRow
-        ' This local hides the class field of the same name, so the count here does not change it.
-        Dim mdecRec_Cnt As Integer                          'レコードカウント
+        Dim intRec_Cnt As Integer                           'レコードカウント
 
         fncCSV_Write_Item = True
 
-        mdecRec_Cnt = gdtbPrint.Rows.Count
+        intRec_Cnt = gdtbPrint.Rows.Count
 
         With gFrmプリント範囲
 
-            .CntFP.mcntFPintPbar(0) = mdecRec_Cnt - 1
+            .CntFP.mcntFPintPbar(0) = intRec_Cnt - 1
             .CntFP.mcntFPintPbar(1) = 0
             .CntFP.Refresh()
 
-            For intK = 0 To mdecRec_Cnt - 1
+            For intK = 0 To intRec_Cnt - 1
 
                 .CntFP.mcntFPintPbar(1) = intK
                 .CntFP.cntsubFP_Disp(6)
@@ -2132,7 +2129,6 @@ Public Class mFrmYD6011
     ''' and does not remember the chosen folder.
     ''' </summary>
     Private Function subPDFFile_Out() As Integer
-        Dim strStatus As String
         Dim intData As Integer
 
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"
@@ -2143,7 +2139,6 @@ Public Class mFrmYD6011
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
 
         gobjCommDB.pfcCSV_Write_Main()
-        strStatus = gobjCommDB.mstrCSV_Write_File_Name
         intData = gobjCommDB.mintCSV_Write_Status
 
         Select Case intData
