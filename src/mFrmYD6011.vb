@@ -1288,7 +1288,7 @@ Public Class mFrmYD6011
                                  ByVal intKikan As Integer, _
                                  ByVal dROW As DataRow)
 
-        Dim rowFind_Zen As DataRow
+        Dim rowFind As DataRow
         Dim strKEY(2) As Object
 
         gItemData.intTenpo = 0
@@ -1311,11 +1311,11 @@ Public Class mFrmYD6011
             strKEY(1) = gItemData.intBusyo
             strKEY(2) = gItemData.lngITEM
 
-            rowFind_Zen = gdtbMain.Rows.Find(strKEY)
-            If rowFind_Zen Is Nothing = True Then
+            rowFind = gdtbMain.Rows.Find(strKEY)
+            If rowFind Is Nothing = True Then
                 subMain_Insert(intType, dROW)
             Else
-                subMain_Update(intType, rowFind_Zen, dROW)
+                subMain_Update(intType, rowFind, dROW)
             End If
 
             ' Monthly periods 1 to 12 are also added into period 13, so row 13 is the year-to-date
@@ -1329,11 +1329,11 @@ Public Class mFrmYD6011
                     gItemData.lngITEM = 13
                     strKEY(2) = gItemData.lngITEM
 
-                    rowFind_Zen = gdtbMain.Rows.Find(strKEY)
-                    If rowFind_Zen Is Nothing = True Then
+                    rowFind = gdtbMain.Rows.Find(strKEY)
+                    If rowFind Is Nothing = True Then
                         subMain_Insert(intType, dROW)
                     Else
-                        subMain_Update(intType, rowFind_Zen, dROW)
+                        subMain_Update(intType, rowFind, dROW)
                     End If
 
             End Select
@@ -1351,11 +1351,11 @@ Public Class mFrmYD6011
             strKEY(1) = gItemData.intBusyo
             strKEY(2) = gItemData.lngITEM
 
-            rowFind_Zen = gdtbMain.Rows.Find(strKEY)
-            If rowFind_Zen Is Nothing = True Then
+            rowFind = gdtbMain.Rows.Find(strKEY)
+            If rowFind Is Nothing = True Then
                 subMain_Insert(intType, dROW)
             Else
-                subMain_Update(intType, rowFind_Zen, dROW)
+                subMain_Update(intType, rowFind, dROW)
             End If
 
             Select Case gItemData.lngITEM
@@ -1365,11 +1365,11 @@ Public Class mFrmYD6011
                     gItemData.lngITEM = 13
                     strKEY(2) = gItemData.lngITEM
 
-                    rowFind_Zen = gdtbMain.Rows.Find(strKEY)
-                    If rowFind_Zen Is Nothing = True Then
+                    rowFind = gdtbMain.Rows.Find(strKEY)
+                    If rowFind Is Nothing = True Then
                         subMain_Insert(intType, dROW)
                     Else
-                        subMain_Update(intType, rowFind_Zen, dROW)
+                        subMain_Update(intType, rowFind, dROW)
                     End If
 
             End Select
@@ -1388,11 +1388,11 @@ Public Class mFrmYD6011
             strKEY(1) = gItemData.intBusyo
             strKEY(2) = gItemData.lngITEM
 
-            rowFind_Zen = gdtbMain.Rows.Find(strKEY)
-            If rowFind_Zen Is Nothing = True Then
+            rowFind = gdtbMain.Rows.Find(strKEY)
+            If rowFind Is Nothing = True Then
                 subMain_Insert(intType, dROW)
             Else
-                subMain_Update(intType, rowFind_Zen, dROW)
+                subMain_Update(intType, rowFind, dROW)
             End If
 
             Select Case gItemData.lngITEM
@@ -1402,11 +1402,11 @@ Public Class mFrmYD6011
                     gItemData.lngITEM = 13
                     strKEY(2) = gItemData.lngITEM
 
-                    rowFind_Zen = gdtbMain.Rows.Find(strKEY)
-                    If rowFind_Zen Is Nothing = True Then
+                    rowFind = gdtbMain.Rows.Find(strKEY)
+                    If rowFind Is Nothing = True Then
                         subMain_Insert(intType, dROW)
                     Else
-                        subMain_Update(intType, rowFind_Zen, dROW)
+                        subMain_Update(intType, rowFind, dROW)
                     End If
 
             End Select
@@ -1477,7 +1477,7 @@ Public Class mFrmYD6011
     Private Sub subMain_Update_KEIHI(ByVal rowFind As DataRow, _
                                      ByVal dROW As DataRow)
         Dim intKBN As Integer
-        Dim rowFind_Zen As DataRow
+        Dim rowSNAME As DataRow
         Dim strKEY(0) As Object
 
         intKBN = dROW("GFRKUBN")
@@ -1486,14 +1486,14 @@ Public Class mFrmYD6011
         ' gdtbSNAME must already hold name table 51, which Fncデータ取得実行 loads before the fetch loop.
         ' If the category is not found, the amount is dropped. A newly inserted row is still added
         ' to gdtbMain with zero values.
-        rowFind_Zen = gdtbSNAME.Rows.Find(strKEY)
-        If rowFind_Zen Is Nothing = True Then
+        rowSNAME = gdtbSNAME.Rows.Find(strKEY)
+        If rowSNAME Is Nothing = True Then
             Exit Sub
         End If
 
         ' VALUE1 values other than 1, 2 or 3 drop the amount. Header C labels buckets 1 to 3 as
         ' 販売費(人件費), 一般管理費(消耗品) and 一般管理費(経費).
-        Select Case CInt(rowFind_Zen("VALUE1"))
+        Select Case CInt(rowSNAME("VALUE1"))
             Case 1
                 rowFind("KEIHI1") = CDec(rowFind("KEIHI1")) + CDec(dROW("KEIHI_UKEI"))
             Case 2
@@ -2758,36 +2758,33 @@ Public Class mFrmYD6011
     Private Sub Subprint_内部作成()
         Dim intI As Integer
         Dim rowDATA As DataRow
-        Dim decZISU As Decimal
-        Dim decYISU As Decimal
-        Dim decTAISU As Decimal
-        Dim intItem As Integer = 0
+        Dim decNENKEI As Decimal
+        Dim decZENNEN As Decimal
+        Dim decYOSAN As Decimal
 
         With gdtbPrint
             For intI = 0 To .Rows.Count - 1
                 rowDATA = gdtbPrint.Rows(intI)
 
-                intItem = rowDATA("ITEM")
-
-                decZISU = rowDATA("MONTH13")
-                decYISU = rowDATA("MONTH14")
-                decTAISU = rowDATA("MONTH15")
+                decNENKEI = rowDATA("MONTH13")
+                decZENNEN = rowDATA("MONTH14")
+                decYOSAN = rowDATA("MONTH15")
 
                 ' An example: year total 1200 and last year 1000 gives 120.0. If either value is
                 ' below 1 (zero, negative or a fraction), the column keeps its default of 0, which
                 ' avoids dividing by zero.
-                If decZISU < 1 Or decYISU < 1 Then
+                If decNENKEI < 1 Or decZENNEN < 1 Then
 
                 Else
-                    rowDATA("ZTAIHI") = (decZISU / decYISU) * 100
+                    rowDATA("ZTAIHI") = (decNENKEI / decZENNEN) * 100
                 End If
 
                 ' An example: year total 900 and budget 1000 gives 90.0. The same below-1 guard
                 ' leaves YTAIHI at 0.
-                If decZISU < 1 Or decTAISU < 1 Then
+                If decNENKEI < 1 Or decYOSAN < 1 Then
 
                 Else
-                    rowDATA("YTAIHI") = (decZISU / decTAISU) * 100
+                    rowDATA("YTAIHI") = (decNENKEI / decYOSAN) * 100
                 End If
 
             Next
@@ -2797,7 +2794,7 @@ Public Class mFrmYD6011
     End Sub
     Private Sub SubMain_To_Print()
 
-        Dim FindRow_ZenNen As DataRow
+        Dim rowFind As DataRow
 
         Dim strKey(2) As Object
         Dim dROW As DataRow
@@ -2821,11 +2818,11 @@ Public Class mFrmYD6011
                 strKey(2) = gItemData.lngITEM
 
                 '表示パラメータチェック
-                FindRow_ZenNen = gdtbPrint.Rows.Find(strKey)
-                If FindRow_ZenNen Is Nothing = True Then
+                rowFind = gdtbPrint.Rows.Find(strKey)
+                If rowFind Is Nothing = True Then
                     subPrint_Insert(dROW)
                 Else
-                    subPrint_UpDate(FindRow_ZenNen, dROW)
+                    subPrint_UpDate(rowFind, dROW)
                 End If
             Next
         Next
