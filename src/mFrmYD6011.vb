@@ -1686,7 +1686,7 @@ Public Class mFrmYD6011
     ''' 8 CSV and 17 settings.
     ''' </summary>
     Private Sub gFrmプリント範囲_Out(ByVal e As Integer)
-        Dim gFrmPrint As New mFrmRptPrint
+        Dim frmPrint As New mFrmRptPrint
         Dim intRC As Integer
 
         With gFrmプリント範囲
@@ -1721,9 +1721,9 @@ Public Class mFrmYD6011
                             ' gintPrintType is set before the report form opens: 1 for preview, 2
                             ' for print and 3 for PDF.
                             gintPrintType = 1
-                            gFrmPrint.ShowDialog()
-                            gFrmPrint.Dispose()
-                            gFrmPrint = Nothing
+                            frmPrint.ShowDialog()
+                            frmPrint.Dispose()
+                            frmPrint = Nothing
                         End If
                     End If
 
@@ -1737,9 +1737,9 @@ Public Class mFrmYD6011
                             End If
                             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
                             gFrmプリント範囲.CntFP.Refresh()
-                            gFrmPrint.ShowDialog()
-                            gFrmPrint.Dispose()
-                            gFrmPrint = Nothing
+                            frmPrint.ShowDialog()
+                            frmPrint.Dispose()
+                            frmPrint = Nothing
                             If gobjCommDB.FncGET_MSG(25, 25) Then
                                 gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
                             End If
@@ -1760,9 +1760,9 @@ Public Class mFrmYD6011
                             intRC = subPDFFile_Out()
                             If intRC = 0 Then
                                 gintPrintType = 3
-                                gFrmPrint.ShowDialog()
-                                gFrmPrint.Dispose()
-                                gFrmPrint = Nothing
+                                frmPrint.ShowDialog()
+                                frmPrint.Dispose()
+                                frmPrint = Nothing
                             End If
                         Else
                             With gobjCommDB
